@@ -18,9 +18,9 @@ Partial Public Class Reports_Reportcompare_Viewdetail : Inherits System.Web.UI.P
         objCnn = objDB.EstablishConnection()
         Dim dt As New DataTable
 
-        ' Each query value goes through CInt, so a missing or non-numeric value throws before
-        ' anything is bound. QueryString lookups ignore case, so "shopID" and "ShopID" read the
-        ' same key.
+        ' Each query value goes through CInt, so a non-numeric value throws before anything is
+        ' bound, while a missing one reads as 0. QueryString lookups ignore case, so "shopID" and
+        ' "ShopID" read the same key.
         getData.ListRecordOrderDetail(objDB, objCnn, CInt(Request.QueryString("TransactionID")), CInt(Request.QueryString("ComputerID")), CInt(Request.QueryString("shopID")), dt)
         Dim SaleDate As Date
         ' The sale date returned here sets the day used by both history sections below.
