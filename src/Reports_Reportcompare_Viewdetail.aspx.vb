@@ -33,6 +33,11 @@ Partial Public Class Reports_Reportcompare_Viewdetail : Inherits System.Web.UI.P
 
     End Sub
 
+    ' Unload runs after Load even when Load throws, so the connection goes back to the pool.
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        objCnn.Close()
+    End Sub
+
     ''' <summary>
     ''' The ProductName column doubles as a row-kind marker. The values "1" to "5" pick a layout,
     ''' and a row whose ProductName is literally "ProductName" gets header colors. Other values keep

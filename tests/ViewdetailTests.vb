@@ -63,9 +63,13 @@ Public Class ViewdetailTests
 
     <Fact>
     Public Sub NonNumericIdEndsInAnErrorPage()
-        Dim Response As HttpResponseMessage = GetPage("TransactionID=1&ComputerID=1&ShopID=abc")
-        Assert.Equal(HttpStatusCode.InternalServerError, Response.StatusCode)
-        Assert.DoesNotContain("Receipt R0001", Response.Content.ReadAsStringAsync().Result)
+        ' More failed requests than data.sql lets the page hold connections, then a sale still shows.
+        For i As Integer = 1 To 3
+            Dim Response As HttpResponseMessage = GetPage("TransactionID=1&ComputerID=1&ShopID=abc")
+            Assert.Equal(HttpStatusCode.InternalServerError, Response.StatusCode)
+            Assert.DoesNotContain("Receipt R0001", Response.Content.ReadAsStringAsync().Result)
+        Next
+        Assert.Contains("Receipt R0001", Html(1))
     End Sub
 
 End Class

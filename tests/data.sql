@@ -1,4 +1,6 @@
 -- Two sales of shop 1 for the tests: sale 1/1 with lines, payments and history, sale 2/1 with none.
+-- The page may hold two connections at once, so one that a request leaves open fails the requests after it.
+ALTER USER 'pos'@'127.0.0.1' WITH MAX_USER_CONNECTIONS 2;
 DELETE FROM ordertransaction; DELETE FROM orderdetail; DELETE FROM paydetail; DELETE FROM promotionhistory; DELETE FROM orderhistory;
 INSERT INTO ordertransaction VALUES (1, 1, 1, 'R0001', 'T5', '2026-12-01'), (2, 1, 1, 'R0002', 'T6', '2026-12-02');
 INSERT INTO orderdetail VALUES (1, 1, 1, 'Coffee', 45, 2, 10), (1, 1, 2, 'Cake', 60, 1, 0);
